@@ -37,7 +37,7 @@ start_site() {
     sed -e "s|@STATE@|$STATE|g" -e "s|@PORT@|$PORT|g" -e "s|@FASTCGI_PORT@|$FASTCGI_PORT|g" nginx.conf > "$STATE/nginx.conf"
     nginx -c "$STATE/nginx.conf"
     for _ in $(seq 60); do
-        curl -s -o /dev/null "http://127.0.0.1:$PORT/" && break
+        case $(curl -s -o /dev/null -w '%{http_code}' "http://127.0.0.1:$PORT/") in 000|502) ;; *) break ;; esac
         sleep 1
     done
     echo "The site is at http://127.0.0.1:$PORT/Insurance/CashReceiptPrint.aspx"

@@ -24,4 +24,25 @@ Public Class PrintTests
         Assert.DoesNotContain("[Item List]", text)
     End Sub
 
+    <Fact>
+    Public Sub ReceiptDetailListsTheBillsAndTheirTotals()
+        Dim text As String = PrintText("rpcslno=9001&mhCode=T1")
+        Assert.Contains("RECEIPT DETAIL", text)
+        Assert.Contains("NEW INDIA ASSURANCE", text)
+        Assert.Contains("TP1 Rahul Nair", text)
+        Assert.Contains("1 Ip Final Bill IPB/101 28/10/2026 TP1 RAHUL NAIR 1000.00 100000.00", text)
+        Assert.Contains("2 Op Consultation OPB/202 30/10/2026 TP2 MEERA DAS 44.00 23456.00", text)
+        Assert.Contains("Total 1044.00 123456.00", text)
+        Assert.Contains("Total: 1,23,456.00", text)
+        Assert.Contains("One Lakh Twenty Three Thousand Four Hundred Fifty Six Only", text)
+    End Sub
+
+    <Fact>
+    Public Sub ReceiptThatDoesNotExistAnswersNoPdf()
+        Dim contentType As String = Nothing
+        Dim body As Byte() = Request("rpcslno=9099&mhCode=T1", contentType)
+        Assert.StartsWith("text/html", contentType)
+        Assert.DoesNotContain("%PDF", Text.Encoding.ASCII.GetString(body))
+    End Sub
+
 End Class
