@@ -1895,9 +1895,9 @@ Partial Public Class Insurance_CashReceiptPrint
                         Dim cnt1 As Integer = 0
                         Dim tdisc As Double = 0.0
                         Dim tds As Double = 0.0
-                        Dim refundtype As String = ""
                         Dim refundamt As String = ""
                         For c As Integer = 0 To dt.Rows.Count - 1
+                            Dim refundtype As String = ""
                             refundamt = IIf(Not IsDBNull(dt.Rows(c)("refhosbank")), dt.Rows(c)("refhosbank"), 0)
                             str.AppendLine("      <tr  style='" & objtbl.ItemRowStyle & "'>")
                             cnt1 = cnt1 + 1
@@ -1956,7 +1956,7 @@ Partial Public Class Insurance_CashReceiptPrint
                                         Case "Date"
                                             str.AppendLine("<td style='" & field.ItemStyle & objtbl.ItemDefaultCellStyle & "'>" & If(IsDBNull(dt.Rows(c)("RFD_DATE")), "", New GenFunction().GetDateString(dt.Rows(c)("RFD_DATE"), "dd/MM/yyyy")) & "</td>")
                                         Case "Amount"
-                                            str.AppendLine("<td style='" & field.ItemStyle & objtbl.ItemDefaultCellStyle & "'>" & FormatNumber(totalAdvancereceived, CType(decimalCount, Integer), TriState.UseDefault, TriState.UseDefault, TriState.False) & "</td>")
+                                            str.AppendLine("<td style='" & field.ItemStyle & objtbl.ItemDefaultCellStyle & "'>" & FormatNumber(refundamount, CType(decimalCount, Integer), TriState.UseDefault, TriState.UseDefault, TriState.False) & "</td>")
 
                                     End Select
                                 End If

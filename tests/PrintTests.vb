@@ -38,6 +38,18 @@ Public Class PrintTests
     End Sub
 
     <Fact>
+    Public Sub RefundListsEachRefundWithItsModeAndTheNetRefund()
+        Dim text As String = PrintText("Page=PrintRefund&rpcslno=9007&mhCode=T1")
+        Assert.Contains("REFUND VOUCHER", text)
+        Assert.Contains("RC/T/9007", text)
+        Assert.Contains(vbLf & "1 Cash 20/11/2026 1500.00" & vbLf, text)
+        Assert.Contains(vbLf & "2 Cheque/Federal Bank RCHQ8899 21/11/2026 3250.00" & vbLf, text)
+        Assert.Contains("Net Refund 4750.00", text)
+        Assert.Contains("Four Thousand Seven Hundred Fifty Only", text)
+        Assert.Contains("Refunded by: Latha Varma", text)
+    End Sub
+
+    <Fact>
     Public Sub ReceiptThatDoesNotExistAnswersNoPdf()
         Dim contentType As String = Nothing
         Dim body As Byte() = Request("rpcslno=9099&mhCode=T1", contentType)
