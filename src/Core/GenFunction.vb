@@ -12,7 +12,6 @@ Namespace Cylaza.Sysatro.CAS.Core
         Public Sub HospitalInformation(ByRef template As String, ByVal mhCode As String)
             Dim dt As DataTable = GetDataTable("SELECT mhc_name, mhc_address, mhc_phone FROM hospital WHERE mh_code = @mhcode",
                                                New NpgsqlParameter("mhcode", mhCode))
-            If dt.Rows.Count = 0 Then Return
             template = template.Replace("[HospitalName]", dt.Rows(0)("mhc_name").ToString()) _
                                .Replace("[HospitalAddress]", dt.Rows(0)("mhc_address").ToString()) _
                                .Replace("[HospitalPhone]", dt.Rows(0)("mhc_phone").ToString())
