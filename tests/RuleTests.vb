@@ -9,6 +9,7 @@ Public Class RuleTests
     <InlineData(9003, "Payment Mode DD", "DD No DD30303 DD Date 04/11/2026", "Bank South Indian Bank Account No.", "DD Issued Bank Indian Bank")>
     <InlineData(9004, "Payment Mode Transfer", "Ref No UTR555666 Date 07/11/2026", "Bank ICICI Bank Account No. 60700800900", "Depositing Bank Union Bank")>
     <InlineData(9005, "Payment Mode Cash")>
+    <InlineData(9008, "Payment Mode Cash ,Card", "Card No CARD9090 Card Date 12/11/2026", "Bank Account No.", "Card Issued Bank HDFC Bank")>
     <InlineData(9006, "Payment Mode Cash ,Cheque", "Cheque No CHQ1212 Cheque Date 09/11/2026", "Bank Federal Bank Account No. 70100", "Cheque Issued Bank Bank of Baroda")>
     Public Sub CashReceiptShowsThePaymentModeAndItsInstrument(ByVal rpcslno As Integer, ByVal mode As String, ByVal ParamArray instrument As String())
         Dim lines As String() = PrintText("Page=PrintReceipt&rpcslno=" & rpcslno & "&mhCode=T1&WithBill=N").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)

@@ -1,4 +1,4 @@
--- The tests' own data: hospital T1, receipts 9001 to 9007. Loaded again on every run.
+-- The tests' own data: hospital T1, receipts 9001 to 9008. Loaded again on every run.
 DELETE FROM refund WHERE rpc_slno BETWEEN 9001 AND 9099;
 DELETE FROM receipt_bill WHERE rpc_slno BETWEEN 9001 AND 9099;
 DELETE FROM receipt WHERE rpc_slno BETWEEN 9001 AND 9099;
@@ -28,7 +28,9 @@ INSERT INTO receipt (rpc_slno, mh_code, rc_no, rcd_date, cu_code, pt_no, rcn_cas
     (9006, 'T1', 'RC/T/9006', '2026-11-10', 'TC1', 'TP1', 1000, 9000, 0, 0, 0, NULL,
      'CHQ1212', '2026-11-09', '70100', 'Bank of Baroda', 'Federal Bank', NULL, NULL, NULL, NULL, 'N', 'Anil Joseph', 'Counter 3'),
     (9007, 'T1', 'RC/T/9007', '2026-11-11', 'TC2', 'TP2', 20000, 0, 0, 0, 0, NULL,
-     NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, 'Excess advance returned', 'Y', 'Anil Joseph', 'Counter 3');
+     NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, 'Excess advance returned', 'Y', 'Anil Joseph', 'Counter 3'),
+    (9008, 'T1', 'RC/T/9008', '2026-11-12', 'TC1', 'TP1', 500, 0, 1500, 0, 0, NULL,
+     'CARD9090', '2026-11-12', NULL, 'HDFC Bank', 'Federal Bank', NULL, NULL, NULL, NULL, 'N', 'Anil Joseph', 'Counter 3');
 
 INSERT INTO receipt_bill VALUES
     (9001, 'IPB/101', 'ip final bill', '2026-10-28', 'TP1', 100000, 1000, 2000),
