@@ -399,6 +399,7 @@ Partial Public Class Insurance_CashReceiptPrint
 
                     End If
                 End If
+                totamt = totamt.Replace("[Item List]", String.Empty)
 
                 totamt = totamt.Replace("[user]", dt.Rows(0)("USC_NAME").ToString())
                 totamt = totamt.Replace("[PrintDate]", DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))
@@ -427,6 +428,7 @@ Partial Public Class Insurance_CashReceiptPrint
 
         Catch ex As Exception
             hucc.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Current.Request.RawUrl, ex, "", "")
+            Throw
         End Try
     End Sub
     Private Sub PrintBillDetail(ByVal rpcslno As String, ByVal mhCode As String)
@@ -819,6 +821,7 @@ Partial Public Class Insurance_CashReceiptPrint
 
                     End If
                 End If
+                totamt = totamt.Replace("[Item List]", String.Empty)
 
 
                 If Not IsDBNull(dt.Rows(0)("RCN_TDS")) Then
@@ -855,6 +858,7 @@ Partial Public Class Insurance_CashReceiptPrint
 
         Catch ex As Exception
             hucc.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Current.Request.RawUrl, ex, "", "")
+            Throw
         End Try
     End Sub
 
@@ -1900,7 +1904,7 @@ Partial Public Class Insurance_CashReceiptPrint
                         Dim refundamt As String = ""
                         For c As Integer = 0 To dt.Rows.Count - 1
                             Dim refundtype As String = ""
-                            refundamt = IIf(Not IsDBNull(dt.Rows(c)("refhosbank")), dt.Rows(c)("refhosbank"), 0)
+                            refundamt = IIf(Not IsDBNull(dt.Rows(c)("refhosbank")), dt.Rows(c)("refhosbank"), "")
                             str.AppendLine("      <tr  style='" & objtbl.ItemRowStyle & "'>")
                             cnt1 = cnt1 + 1
                             totalAdvancereceived = totalAdvancereceived + IIf(Not IsDBNull(dt.Rows(c)("RFN_CASH")), dt.Rows(c)("RFN_CASH"), 0)
@@ -1998,7 +2002,7 @@ Partial Public Class Insurance_CashReceiptPrint
                 If Not IsDBNull(dt.Rows(0)("RCF_REMARKS")) Then
                     totamt = totamt.Replace("[Remarks]", "Remarks:" + dt.Rows(0)("RCF_REMARKS").ToString())
                 Else
-                    totamt = totamt.Replace("[Remarks]", CType(0, String))
+                    totamt = totamt.Replace("[Remarks]", String.Empty)
                 End If
 
                 Dim pdfGen As PDFGenerator = New PDFGenerator
@@ -2021,6 +2025,7 @@ Partial Public Class Insurance_CashReceiptPrint
 
         Catch ex As Exception
             hucc.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Current.Request.RawUrl, ex, "", "")
+            Throw
         End Try
     End Sub
 End Class
