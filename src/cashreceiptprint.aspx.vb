@@ -16,7 +16,7 @@ Partial Public Class Insurance_CashReceiptPrint
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Dim hos As New HospitalDto
-        Dim hucc As New GenFunction
+        Dim genFunction As New GenFunction
         Dim hosp As HospitalBLL = New Cylaza.Sysatro.CAS.Domain.HospitalBLL
         Dim objoprcpt As New OPBillBLL
         Dim objcrite As New Criteria
@@ -39,8 +39,8 @@ Partial Public Class Insurance_CashReceiptPrint
         Dim dt As New DataTable
         Dim dt1 As DataTable
         Dim totamt As String = ""
-        Dim hucc As New GenFunction
-        Dim ipds As New InsuranceBLL
+        Dim genFunction As New GenFunction
+        Dim insurance As New InsuranceBLL
         Dim cnt As Integer = 0
         Dim str As New StringBuilder
         Dim totcharges As Double = 0.0
@@ -59,17 +59,17 @@ Partial Public Class Insurance_CashReceiptPrint
             totamt = Server.HtmlDecode(sr.ReadToEnd())
             sr.Close()
 
-            hucc.HospitalInformation(totamt, mhCode)
+            genFunction.HospitalInformation(totamt, mhCode)
 
-            dt = ipds.PrintCashReceipt(rpcslno, mhCode)
+            dt = insurance.PrintCashReceipt(rpcslno, mhCode)
 
             Dim objprinttbllist As PrintTableList = New PrintTableList
             Dim objtbl As PrintTable = New PrintTable
-            objprinttbllist = hucc.GetPrintTable(totamt)
+            objprinttbllist = genFunction.GetPrintTable(totamt)
             objtbl = objprinttbllist.GetPrintTable("[Item List]")
             dt1 = New DataTable
 
-            dt1 = ipds.GetReceiptDetails(rpcslno, mhCode)
+            dt1 = insurance.GetReceiptDetails(rpcslno, mhCode)
 
             If WithBill = "N" Then
                 totamt = totamt.Replace("[Item List]", String.Empty)
@@ -419,15 +419,15 @@ Partial Public Class Insurance_CashReceiptPrint
                 Dim errp As String = pdfGen.ErrorString
                 If pdfGen.ErrorString <> "" Then
 
-                    hucc.AddToLogFile("PrintBill ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Html Content: " + totamt, Nothing, "", "")
+                    genFunction.AddToLogFile("PrintBill ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Html Content: " + totamt, Nothing, "", "")
                 End If
                 pdfGen.DebugMode = False
-                hucc.RunScript(Me, "window.parent.$('#DivMainPage').css('display','');", True)
-                hucc.RunScript(Me, "window.parent.$('#divPageLoad').css('display','none');", True)
+                genFunction.RunScript(Me, "window.parent.$('#DivMainPage').css('display','');", True)
+                genFunction.RunScript(Me, "window.parent.$('#divPageLoad').css('display','none');", True)
             End If
 
         Catch ex As Exception
-            hucc.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Current.Request.RawUrl, ex, "", "")
+            genFunction.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Current.Request.RawUrl, ex, "", "")
             Throw
         End Try
     End Sub
@@ -435,9 +435,9 @@ Partial Public Class Insurance_CashReceiptPrint
         Dim dt As New DataTable
         Dim dt1 As DataTable
         Dim totamt As String = ""
-        Dim hucc As New GenFunction
+        Dim genFunction As New GenFunction
         Dim reg As RegistrationBLL
-        Dim ipds As New InsuranceBLL
+        Dim insurance As New InsuranceBLL
         Dim cnt As Integer = 0
         Dim str As New StringBuilder
         Dim totcharges As Double = 0.0
@@ -461,9 +461,9 @@ Partial Public Class Insurance_CashReceiptPrint
 
             sr.Close()
 
-            hucc.HospitalInformation(totamt, mhCode)
+            genFunction.HospitalInformation(totamt, mhCode)
 
-            dt = ipds.PrintCashReceipt(rpcslno, mhCode)
+            dt = insurance.PrintCashReceipt(rpcslno, mhCode)
             If dt.Rows.Count > 0 Then
                 Session("receiptnos") = dt.Rows(0)("RC_NO").ToString()
                 totamt = totamt.Replace("[rcno]", dt.Rows(0)("RC_NO").ToString())
@@ -471,10 +471,10 @@ Partial Public Class Insurance_CashReceiptPrint
 
                 Dim objprinttbllist As PrintTableList = New PrintTableList
                 Dim objtbl As PrintTable = New PrintTable
-                objprinttbllist = hucc.GetPrintTable(totamt)
+                objprinttbllist = genFunction.GetPrintTable(totamt)
                 objtbl = objprinttbllist.GetPrintTable("[Item List]")
 
-                dt1 = ipds.GetReceiptDetails(rpcslno, mhCode)
+                dt1 = insurance.GetReceiptDetails(rpcslno, mhCode)
                 Dim isUpperCaseEnable As Boolean = False
                 If totamt.Contains("<!--[Uppercase=Y]-->") Then
                     isUpperCaseEnable = True
@@ -849,15 +849,15 @@ Partial Public Class Insurance_CashReceiptPrint
                 Dim errp As String = pdfGen.ErrorString
                 If pdfGen.ErrorString <> "" Then
 
-                    hucc.AddToLogFile("PrintBill ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Html Content: " + totamt, Nothing, "", "")
+                    genFunction.AddToLogFile("PrintBill ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Html Content: " + totamt, Nothing, "", "")
                 End If
                 pdfGen.DebugMode = False
-                hucc.RunScript(Me, "window.parent.$('#DivMainPage').css('display','');", True)
-                hucc.RunScript(Me, "window.parent.$('#divPageLoad').css('display','none');", True)
+                genFunction.RunScript(Me, "window.parent.$('#DivMainPage').css('display','');", True)
+                genFunction.RunScript(Me, "window.parent.$('#divPageLoad').css('display','none');", True)
             End If
 
         Catch ex As Exception
-            hucc.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Current.Request.RawUrl, ex, "", "")
+            genFunction.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Current.Request.RawUrl, ex, "", "")
             Throw
         End Try
     End Sub
@@ -1753,9 +1753,9 @@ Partial Public Class Insurance_CashReceiptPrint
     Private Sub PrintRefundAdvance(ByVal rpcslno As String, ByVal mhCode As String)
         Dim dt As New DataTable
         Dim totamt As String = ""
-        Dim hucc As New GenFunction
+        Dim genFunction As New GenFunction
         Dim reg As RegistrationBLL
-        Dim ipds As New InsuranceBLL
+        Dim insurance As New InsuranceBLL
         Dim cnt As Integer = 0
         Dim str As New StringBuilder
         Dim totcharges As Double = 0.0
@@ -1774,13 +1774,13 @@ Partial Public Class Insurance_CashReceiptPrint
 
             sr.Close()
 
-            hucc.HospitalInformation(totamt, mhCode)
+            genFunction.HospitalInformation(totamt, mhCode)
 
-            dt = ipds.PrintCashReceipt(rpcslno, mhCode)
+            dt = insurance.PrintCashReceipt(rpcslno, mhCode)
 
             Dim objprinttbllist As PrintTableList = New PrintTableList
             Dim objtbl As PrintTable = New PrintTable
-            objprinttbllist = hucc.GetPrintTable(totamt)
+            objprinttbllist = genFunction.GetPrintTable(totamt)
             objtbl = objprinttbllist.GetPrintTable("[Item List]")
 
             Dim PanNumber As String = ""
@@ -2016,15 +2016,15 @@ Partial Public Class Insurance_CashReceiptPrint
                 Dim errp As String = pdfGen.ErrorString
                 If pdfGen.ErrorString <> "" Then
 
-                    hucc.AddToLogFile("PrintBill ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Html Content: " + totamt, Nothing, "", "")
+                    genFunction.AddToLogFile("PrintBill ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Html Content: " + totamt, Nothing, "", "")
                 End If
                 pdfGen.DebugMode = False
-                hucc.RunScript(Me, "window.parent.$('#DivMainPage').css('display','');", True)
-                hucc.RunScript(Me, "window.parent.$('#divPageLoad').css('display','none');", True)
+                genFunction.RunScript(Me, "window.parent.$('#DivMainPage').css('display','');", True)
+                genFunction.RunScript(Me, "window.parent.$('#divPageLoad').css('display','none');", True)
             End If
 
         Catch ex As Exception
-            hucc.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Current.Request.RawUrl, ex, "", "")
+            genFunction.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Current.Request.RawUrl, ex, "", "")
             Throw
         End Try
     End Sub
