@@ -404,9 +404,9 @@ Partial Public Class Insurance_CashReceiptPrint
                 totamt = totamt.Replace("[user]", dt.Rows(0)("USC_NAME").ToString())
                 totamt = totamt.Replace("[PrintDate]", DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))
                 totamt = totamt.Replace("[counter]", dt.Rows(0)("CNC_DESC").ToString())
-                Dim rupeesort As String
-                rupeesort = GetInWords(CType(totcharges, Long))
-                totamt = totamt.Replace("[rupees]", rupeesort.ToString)
+                Dim amountInWords As String
+                amountInWords = GetInWords(CType(totcharges, Long))
+                totamt = totamt.Replace("[rupees]", amountInWords)
 
                 Dim pdfGen As PDFGenerator = New PDFGenerator
                 pdfGen.SourceHtmlString = totamt
@@ -834,9 +834,9 @@ Partial Public Class Insurance_CashReceiptPrint
                 totamt = totamt.Replace("[user]", dt.Rows(0)("USC_NAME").ToString())
                 totamt = totamt.Replace("[PrintDate]", DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))
                 totamt = totamt.Replace("[counter]", dt.Rows(0)("CNC_DESC").ToString())
-                Dim rupeesort As String
-                rupeesort = GetInWords(CType(totcharges, Long))
-                totamt = totamt.Replace("[rupees]", rupeesort.ToString)
+                Dim amountInWords As String
+                amountInWords = GetInWords(CType(totcharges, Long))
+                totamt = totamt.Replace("[rupees]", amountInWords)
 
                 Dim pdfGen As PDFGenerator = New PDFGenerator
                 pdfGen.SourceHtmlString = totamt
@@ -1901,10 +1901,10 @@ Partial Public Class Insurance_CashReceiptPrint
                         Dim cnt1 As Integer = 0
                         Dim tdisc As Double = 0.0
                         Dim tds As Double = 0.0
-                        Dim refundamt As String = ""
+                        Dim refundbank As String = ""
                         For c As Integer = 0 To dt.Rows.Count - 1
                             Dim refundtype As String = ""
-                            refundamt = IIf(Not IsDBNull(dt.Rows(c)("refhosbank")), dt.Rows(c)("refhosbank"), "")
+                            refundbank = IIf(Not IsDBNull(dt.Rows(c)("refhosbank")), dt.Rows(c)("refhosbank"), "")
                             str.AppendLine("      <tr  style='" & objtbl.ItemRowStyle & "'>")
                             cnt1 = cnt1 + 1
                             totalAdvancereceived = totalAdvancereceived + IIf(Not IsDBNull(dt.Rows(c)("RFN_CASH")), dt.Rows(c)("RFN_CASH"), 0)
@@ -1921,8 +1921,8 @@ Partial Public Class Insurance_CashReceiptPrint
                             If Not IsDBNull(dt.Rows(c)("RFN_CHK")) Then
                                 If Val(dt.Rows(c)("RFN_CHK")) > 0 Then
                                     refundtype = IIf(refundtype <> "", refundtype + ",Cheque", "Cheque")
-                                    If refundamt <> "" Then
-                                        refundtype = IIf(refundtype <> "", refundtype + "/" + refundamt, refundtype)
+                                    If refundbank <> "" Then
+                                        refundtype = IIf(refundtype <> "", refundtype + "/" + refundbank, refundtype)
                                     End If
 
                                     refundamount = dt.Rows(c)("RFN_CHK")
@@ -1934,8 +1934,8 @@ Partial Public Class Insurance_CashReceiptPrint
                             If Not IsDBNull(dt.Rows(c)("RFN_CARD")) Then
                                 If Val(dt.Rows(c)("RFN_CARD")) > 0 Then
                                     refundtype = IIf(refundtype <> "", refundtype + ",Card", "Card")
-                                    If refundamt <> "" Then
-                                        refundtype = IIf(refundtype <> "", refundtype + "/" + refundamt, refundtype)
+                                    If refundbank <> "" Then
+                                        refundtype = IIf(refundtype <> "", refundtype + "/" + refundbank, refundtype)
                                     End If
                                     refundamount = dt.Rows(c)("RFN_CARD")
                                 End If
@@ -1944,8 +1944,8 @@ Partial Public Class Insurance_CashReceiptPrint
                             If Not IsDBNull(dt.Rows(c)("RFN_DD")) Then
                                 If Val(dt.Rows(c)("RFN_DD")) > 0 Then
                                     refundtype = IIf(refundtype <> "", refundtype + ",DD", "DD")
-                                    If refundamt <> "" Then
-                                        refundtype = IIf(refundtype <> "", refundtype + "/" + refundamt, refundtype)
+                                    If refundbank <> "" Then
+                                        refundtype = IIf(refundtype <> "", refundtype + "/" + refundbank, refundtype)
                                     End If
                                     refundamount = dt.Rows(c)("RFN_DD")
                                 End If
@@ -1996,9 +1996,9 @@ Partial Public Class Insurance_CashReceiptPrint
                 totamt = totamt.Replace("[user]", dt.Rows(0)("refunduser").ToString())
                 totamt = totamt.Replace("[PrintDate]", DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture))
                 totamt = totamt.Replace("[counter]", dt.Rows(0)("CNC_DESC").ToString())
-                Dim rupeesort As String
-                rupeesort = GetInWords(CType(totalAdvancereceived, Long))
-                totamt = totamt.Replace("[rupees]", rupeesort.ToString)
+                Dim amountInWords As String
+                amountInWords = GetInWords(CType(totalAdvancereceived, Long))
+                totamt = totamt.Replace("[rupees]", amountInWords)
                 If Not IsDBNull(dt.Rows(0)("RCF_REMARKS")) Then
                     totamt = totamt.Replace("[Remarks]", "Remarks:" + dt.Rows(0)("RCF_REMARKS").ToString())
                 Else
