@@ -16,9 +16,7 @@ Partial Public Class Insurance_CashReceiptPrint
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Dim hos As New HospitalDto
-        Dim genFunction As New GenFunction
         Dim hosp As HospitalBLL = New Cylaza.Sysatro.CAS.Domain.HospitalBLL
-        Dim objoprcpt As New OPBillBLL
         Dim objcrite As New Criteria
 
         hos = hosp.Retrieve(objcrite)(0)
@@ -41,7 +39,6 @@ Partial Public Class Insurance_CashReceiptPrint
         Dim totamt As String = ""
         Dim genFunction As New GenFunction
         Dim insurance As New InsuranceBLL
-        Dim cnt As Integer = 0
         Dim str As New StringBuilder
         Dim totcharges As Double = 0.0
         Dim ReceiptMode As String = ""
@@ -416,7 +413,6 @@ Partial Public Class Insurance_CashReceiptPrint
                 Response.AddHeader("content-disposition", "inline;filename=" + pdfFileName)
 
                 Response.Write(pdfGen.GeneratePdfDocument(True))
-                Dim errp As String = pdfGen.ErrorString
                 If pdfGen.ErrorString <> "" Then
 
                     genFunction.AddToLogFile("PrintBill ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Html Content: " + totamt, Nothing, "", "")
@@ -438,7 +434,6 @@ Partial Public Class Insurance_CashReceiptPrint
         Dim genFunction As New GenFunction
         Dim reg As RegistrationBLL
         Dim insurance As New InsuranceBLL
-        Dim cnt As Integer = 0
         Dim str As New StringBuilder
         Dim totcharges As Double = 0.0
         Dim PANno As String
@@ -846,7 +841,6 @@ Partial Public Class Insurance_CashReceiptPrint
                 Response.AddHeader("content-disposition", "inline;filename=" + pdfFileName)
 
                 Response.Write(pdfGen.GeneratePdfDocument(True))
-                Dim errp As String = pdfGen.ErrorString
                 If pdfGen.ErrorString <> "" Then
 
                     genFunction.AddToLogFile("PrintBill ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Html Content: " + totamt, Nothing, "", "")
@@ -1756,10 +1750,7 @@ Partial Public Class Insurance_CashReceiptPrint
         Dim genFunction As New GenFunction
         Dim reg As RegistrationBLL
         Dim insurance As New InsuranceBLL
-        Dim cnt As Integer = 0
         Dim str As New StringBuilder
-        Dim totcharges As Double = 0.0
-        Dim ReceiptMode As String = ""
 
         str.Append("")
         Try
@@ -1875,13 +1866,13 @@ Partial Public Class Insurance_CashReceiptPrint
                     End If
                     If Not IsDBNull(dt.Rows(0)("patientadvance")) Then
                         If dt.Rows(0)("patientadvance") = "Y" Then
-                            totamt = totamt.Replace("[hidepatient]", CType(1, String))
+                            totamt = totamt.Replace("[hidepatient]", "1")
                         Else
-                            totamt = totamt.Replace("[hidepatient]", CType(0, String))
+                            totamt = totamt.Replace("[hidepatient]", "0")
                         End If
 
                     Else
-                        totamt = totamt.Replace("[hidepatient]", CType(0, String))
+                        totamt = totamt.Replace("[hidepatient]", "0")
                     End If
                 End With
 
@@ -1899,8 +1890,6 @@ Partial Public Class Insurance_CashReceiptPrint
                         str.AppendLine("</thead>")
                         str.AppendLine("<tbody>")
                         Dim cnt1 As Integer = 0
-                        Dim tdisc As Double = 0.0
-                        Dim tds As Double = 0.0
                         Dim refundbank As String = ""
                         For c As Integer = 0 To dt.Rows.Count - 1
                             Dim refundtype As String = ""
@@ -2013,7 +2002,6 @@ Partial Public Class Insurance_CashReceiptPrint
                 Response.AddHeader("content-disposition", "inline;filename=" + pdfFileName)
 
                 Response.Write(pdfGen.GeneratePdfDocument(True))
-                Dim errp As String = pdfGen.ErrorString
                 If pdfGen.ErrorString <> "" Then
 
                     genFunction.AddToLogFile("PrintBill ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Html Content: " + totamt, Nothing, "", "")
